@@ -85,7 +85,7 @@ Module Functions
          l_tmp = SBox(l_Cnt)
          SBox(l_Cnt) = SBox(lJ)
          SBox(lJ) = l_tmp
-         CryptRC4 = CryptRC4 & Chr$(pvCryptXor(SBox((SBox(l_Cnt) + SBox(lJ)) Mod 256), Asc(Mid$(sText, l_Loop, 1))))
+         CryptRC4 = CryptRC4 & Chr(pvCryptXor(SBox((SBox(l_Cnt) + SBox(lJ)) Mod 256), Asc(Mid$(sText, l_Loop, 1))))
       Next
    End Function
    Private Function pvCryptXor(lI As Long, lJ As Long) As Long
@@ -130,7 +130,7 @@ Module Functions
       Dim lC As Long
       FromHexDump = ""
       For lC = 1 To Len(sText) Step 2
-         FromHexDump = FromHexDump & Chr$(CLng("&H" & Mid$(sText, lC, 2)))
+         FromHexDump = FromHexDump & Chr(CLng("&H" & Mid$(sText, lC, 2)))
       Next
    End Function
    ''' <summary>
