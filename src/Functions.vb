@@ -362,6 +362,7 @@ Module Functions
          Dim Folder As String = System.IO.Path.GetDirectoryName(_FileName)
          If System.IO.Directory.Exists(Folder) Then
             Dim nWrite As New System.IO.StreamWriter(_FileName, False)
+            nWrite.NewLine = vbCrLf
             For Each kvp As System.Collections.Generic.KeyValuePair(Of String, System.Collections.Generic.Dictionary(Of String, String)) In _Sections
                nWrite.WriteLine("[" & kvp.Key & "]")
                If kvp.Value IsNot Nothing Then
