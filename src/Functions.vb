@@ -465,11 +465,12 @@ Module Functions
 
          VSmtp = New SmtpClient(SMTP, Port)
          VSmtp.Credentials = New NetworkCredential(UserName, UserPassword)
+         VSmtp.EnableSsl = SSL
          VSmtp.DeliveryMethod = SmtpDeliveryMethod.Network
          VSmtp.Send(VEmail)
 
 
-         VEmail.Attachments.Clear()
+         VEmail.Attachments.Dispose()
          VSmtp = Nothing
          VEmail = Nothing
 

@@ -60,4 +60,28 @@ Public Class SettingsTests
         Assert.Equal("abcdefgh" & vbCrLf & "ij", SplitSize("abcdefgh ij"))
         Assert.Equal("short", SplitSize("short"))
     End Sub
+
+    <Fact>
+    Public Sub EmailWithSslAsksTheServerForEncryption()
+        Dim listener As New Net.Sockets.TcpListener(Net.IPAddress.Loopback, 0)
+        Dim command As String = Nothing
+        listener.Start()
+        ' A mail server on this machine that offers STARTTLS and notes the command after EHLO.
+        Dim server As New Threading.Thread(Sub()
+                                               Using client As Net.Sockets.TcpClient = listener.AcceptTcpClient()
+                                                   Dim reader As New StreamReader(client.GetStream())
+                                                   Dim writer As New StreamWriter(client.GetStream()) With {.AutoFlush = True}
+                                                   writer.Write("220 ready" & vbCrLf)
+                                                   reader.ReadLine()
+                                                   writer.Write("250-localhost" & vbCrLf & "250 STARTTLS" & vbCrLf)
+                                                   command = reader.ReadLine()
+                                               End Using
+                                           End Sub) With {.IsBackground = True}
+        server.Start()
+        CreateEmail("Subject", "Body", "Sender", "from@example.com", "127.0.0.1", CType(listener.LocalEndpoint, Net.IPEndPoint).Port,
+                    True, "user", "secret", "to@example.com")
+        Assert.True(server.Join(10000))
+        listener.Stop()
+        Assert.Equal("STARTTLS", command)
+    End Sub
 End Class
