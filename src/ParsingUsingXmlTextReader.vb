@@ -177,6 +177,7 @@ Module ParsingUsingXmlTextReader
 
             My.Computer.FileSystem.RenameFile(fileName, My.Computer.FileSystem.GetName(fileName) & ".imported")
             ReDim aFields(1024, 5)
+            ReDim aFieldsRoot(1024, 1)
         Next
 
 

@@ -22,7 +22,9 @@ Public Class ConversionTests
             "<root><name>Order</name><number>42</number><templateId>7</templateId><templateName>Order form</templateName>" &
             "<values><value>Smith, John</value><fieldName>Customer</fieldName></values>" &
             "<values><value>Tom &amp; Jerry's &lt;shop&gt;</value><fieldName>Shop</fieldName></values></root>")
-        File.WriteAllText(Path.Combine(nf, "TOP.XML"), "<root><name>Top</name><values><value>x</value><fieldName>F</fieldName></values></root>")
+        ' TOP.XML is converted first, and its root fields outnumber ORDER1's.
+        File.WriteAllText(Path.Combine(nf, "TOP.XML"), "<root><name>Top</name><submitterEmail>a@b.c</submitterEmail><customerNumber>9</customerNumber>" &
+            "<templateName>T</templateName><customerName>Ann</customerName><values><value>x</value><fieldName>F</fieldName></values></root>")
         File.WriteAllText(Path.Combine(nf, "SALES", "ORDER1.pdf"), "pdf")
         Using zip As New Ionic.Zip.ZipFile()
             zip.AddEntry("photo.jpg", "new photo")
@@ -42,6 +44,7 @@ Public Class ConversionTests
         Assert.Contains("<catalog documentType=""Order"">Orders &amp; Co</catalog>", order)
         Assert.Contains("<field name=""Shop"">Tom &amp; Jerry&apos;s &lt;shop&gt;</field>", order)
         Assert.Contains("<field name=""number"">42</field>", order)
+        Assert.DoesNotContain("customerName", order)
         Assert.Equal("$TEMPLATEID,$DOCUMENTNAME,Customer,Shop" & vbCrLf & "7,Order form,""Smith, John"",Tom & Jerry's <shop>" & vbCrLf,
                      File.ReadAllText(Path.Combine(hot, "Order_42-csv.csv")))
         Assert.Contains("<electronicFile>" & hot & "/Order_42-csv.csv</electronicFile>", File.ReadAllText(Path.Combine(hot, "Sales", "Order_42-csv.xml")))
