@@ -8,7 +8,6 @@ Public Class frmConfig
             ParsingUsingXmlTextReader.Main()
             End
         End If
-        Call BuildToolTips()
         ' Setting Text raises TextChanged, but each handler compares against the same INI key, so
         ' loading stored values leaves lChanged False.
         txtXMLDirectory.Text = GetINI.GetValue("Settings", "cXMLDirectory")
@@ -17,6 +16,7 @@ Public Class frmConfig
         txtDocType.Text = GetINI.GetValue("Settings", "cDocType")
         txtImageCatalog.Text = GetINI.GetValue("Settings", "CatalogForImages")
         txtImageDocType.Text = GetINI.GetValue("Settings", "DocTypeForImages")
+        Call BuildToolTips()
     End Sub
 
 #Region "cmdSave_Click"
@@ -146,10 +146,10 @@ Public Class frmConfig
 #End Region
 
     Private Sub txtXMLDirectory_LostFocus(ByVal sender As Object, ByVal e As System.EventArgs) Handles txtXMLDirectory.LostFocus
-        ' The text is left alone when it is empty or already ends in a backslash; otherwise it is
-        ' trimmed and a backslash is added, e.g. "C:\Out" (last "\" at 3, length 6) becomes
-        ' "C:\Out\".
-        If InStrRev(LTrim(RTrim(txtXMLDirectory.Text)), "\") = Len(txtXMLDirectory.Text) Then
+        ' The text is left alone when it is blank or already ends in a backslash, spaces aside;
+        ' otherwise it is trimmed and a backslash is added, e.g. "C:\Out" (last "\" at 3, length 6)
+        ' becomes "C:\Out\".
+        If InStrRev(LTrim(RTrim(txtXMLDirectory.Text)), "\") = Len(LTrim(RTrim(txtXMLDirectory.Text))) Then
         Else
             txtXMLDirectory.Text = LTrim(RTrim(txtXMLDirectory.Text)) & "\"
             lChanged = True
@@ -165,7 +165,7 @@ Public Class frmConfig
     End Sub
 
     Private Sub txtXMLLoadDirectory_LostFocus(ByVal sender As Object, ByVal e As System.EventArgs) Handles txtXMLLoadDirectory.LostFocus
-        If InStrRev(LTrim(RTrim(txtXMLLoadDirectory.Text)), "\") = Len(txtXMLLoadDirectory.Text) Then
+        If InStrRev(LTrim(RTrim(txtXMLLoadDirectory.Text)), "\") = Len(LTrim(RTrim(txtXMLLoadDirectory.Text))) Then
         Else
             txtXMLLoadDirectory.Text = LTrim(RTrim(txtXMLLoadDirectory.Text)) & "\"
             lChanged = True
