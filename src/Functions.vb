@@ -277,6 +277,9 @@ Module Functions
          If Not System.IO.File.Exists(IniFileName) Then Throw New System.IO.FileLoadException(String.Format("The file {0} is not found", IniFileName))
          Dim reader As New System.IO.StreamReader(IniFileName)
          Dim contents As String = reader.ReadToEnd
+         reader.Close()
+         reader.Dispose()
+         reader = Nothing
 
          ' Splits on CR only. The LF of each CRLF pair is removed by Trim, and a file using bare
          ' LF line ends reads as a single line.
@@ -309,9 +312,6 @@ Module Functions
                CurrentSection.Add(Key.ToUpper, Value)
             End If
          Next
-         reader.Close()
-         reader.Dispose()
-         reader = Nothing
       End Sub
 
       ''' <summary>
