@@ -18,7 +18,7 @@ Module Functions
    Public cForm As String
    Public aFieldsWithValue(1024, 2)
    Public args(4)
-   Public ADOBDObjects(10, 2)
+   Public ADODBObjects(10, 2)
    Public aryFormFieldName(1024)
 
 
