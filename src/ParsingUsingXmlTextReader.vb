@@ -182,16 +182,16 @@ Module ParsingUsingXmlTextReader
 
 
     End Sub
-    Public Function CreateXML(ByVal Catalog As String, ByVal DocType As String, ByVal XMLFileName As String, ByVal PDFName As String, ByVal Folder As String)
+    Public Function CreateXML(ByVal Catalog As String, ByVal DocType As String, ByVal XMLFileName As String, ByVal ElectronicFile As String, ByVal Folder As String)
         CheckDirectory(cXMLDirectory & Folder)
         Dim cFilename As String = cXMLDirectory & Folder & "\" & XMLFileName & ".xml"
         Dim n As Integer
-        Dim AttributeOut As Object
+        Dim AttributeOut As String
         Dim FieldValueOut As String
         Dim FieldNOut As String
         AttributeOut = "<?xml version=" & Chr(34) & "1.0" & Chr(34) & " encoding=" & Chr(34) & "utf-8" & Chr(34) & " standalone=" & Chr(34) & "yes" & Chr(34) & "?>" & vbNewLine
         AttributeOut = AttributeOut & "<document xmlns=" & Chr(34) & "http://www.ademero.com/XmlSchemas/ContentCentral/XmlCaptureDescriptorV1.2" & Chr(34) & ">" & vbNewLine
-        AttributeOut = AttributeOut & "<electronicFile>" & ReplaceCharctersXML(PDFName) & "</electronicFile>" & vbNewLine
+        AttributeOut = AttributeOut & "<electronicFile>" & ReplaceCharctersXML(ElectronicFile) & "</electronicFile>" & vbNewLine
         AttributeOut = AttributeOut & "<destination>" & vbNewLine
         AttributeOut = AttributeOut & Chr(9) & "<catalog documentType=" & Chr(34) & ReplaceCharctersXML(DocType) & Chr(34) & ">" & ReplaceCharctersXML(Catalog) & "</catalog>" & vbNewLine
         AttributeOut = AttributeOut & "</destination>" & vbNewLine
@@ -222,10 +222,9 @@ Module ParsingUsingXmlTextReader
         My.Computer.FileSystem.WriteAllText(cFilename, AttributeOut, False)
         Return vbTrue
     End Function
-    Public Function CreateCSVFile(ByVal PDFName As String)
+    Public Function CreateCSVFile(ByVal CSVName As String)
         Dim First As Boolean = True
         Dim cText As String = Chr(34)
-        Dim File As String = PDFName
         Dim CSVText As String = ""
         CSVText = "$TEMPLATEID,$DOCUMENTNAME,"
         Dim a, b, c, d As Integer
@@ -264,7 +263,7 @@ Module ParsingUsingXmlTextReader
 
         'CHANGE LAST ROW CHARACTER FROM , TO BLANK
         CSVText = Mid(CSVText, 1, Len(CSVText) - 1) & vbNewLine
-        My.Computer.FileSystem.WriteAllText(File, CSVText, False)
+        My.Computer.FileSystem.WriteAllText(CSVName, CSVText, False)
         Return vbTrue
     End Function
     Public Function CheckDirectory(ByVal cFolder As String) As String
